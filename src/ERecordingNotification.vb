@@ -77,8 +77,9 @@ Public Class ERecordingNotification
 
     ''' <summary>
     ''' Parses Data as XML into a package. FirstOrDefault builds only the root element's package, so
-    ''' Id, Number, PQueueId, CQueueId and RelatedUserIds must be direct children of the root. A
-    ''' missing element or a non-numeric value throws, and the exception is rethrown unchanged.
+    ''' Id, Number, PreviousQueueId, CurrentQueueId and RelatedUserIds must be direct children of the
+    ''' root; an empty queue id reads as Nothing. A missing element or a non-numeric value throws, and
+    ''' the exception is rethrown unchanged.
     ''' </summary>
     Public Function ConvertData() As ERecordNotificationPackage
         If Me._data IsNot Nothing Then
@@ -89,8 +90,8 @@ Public Class ERecordingNotification
                                { _
                                   .Id = CInt(erec.Element("Id").Value), _
                                   .Number = erec.Element("Number").Value, _
-                                  .PreviousQueueId = CInt(erec.Element("PQueueId").Value), _
-                                  .CurrentQueueId = CInt(erec.Element("CQueueId").Value), _
+                                  .PreviousQueueId = If(String.IsNullOrEmpty(erec.Element("PreviousQueueId").Value), Nothing, CType(CInt(erec.Element("PreviousQueueId").Value), Int32?)), _
+                                  .CurrentQueueId = If(String.IsNullOrEmpty(erec.Element("CurrentQueueId").Value), Nothing, CType(CInt(erec.Element("CurrentQueueId").Value), Int32?)), _
                                   .RelatedUserIds = ToIntegerList(From id In erec.Element("RelatedUserIds").Elements("Id") Select id.Value) _
                                }
                 Dim package As ERecordNotificationPackage = packages.FirstOrDefault()
@@ -117,8 +118,8 @@ Public Class ERecordingNotification
                            { _
                               .Id = CInt(erec.Element("Id").Value), _
                               .Number = erec.Element("Number").Value, _
-                              .PreviousQueueId = CInt(erec.Element("PQueueId").Value), _
-                              .CurrentQueueId = CInt(erec.Element("CQueueId").Value), _
+                              .PreviousQueueId = If(String.IsNullOrEmpty(erec.Element("PreviousQueueId").Value), Nothing, CType(CInt(erec.Element("PreviousQueueId").Value), Int32?)), _
+                              .CurrentQueueId = If(String.IsNullOrEmpty(erec.Element("CurrentQueueId").Value), Nothing, CType(CInt(erec.Element("CurrentQueueId").Value), Int32?)), _
                               .RelatedUserIds = ToIntegerList(From id In erec.Element("RelatedUserIds").Elements("Id") Select id.Value) _
                            }
             Dim package As ERecordNotificationPackage = packages.FirstOrDefault()

@@ -26,6 +26,17 @@ Public Class NotificationHeartbeat : Implements IDisposable
         End Set
     End Property
 
+    ''' <summary>
+    ''' Each tick raises HeartbeatReady carrying DefaultMessage.
+    ''' </summary>
+    Public Sub New(interval As TimeSpan)
+        Me.ReoccurrenceTime = interval
+        Me.DefaultMessage = getMessage()
+        _heartbeatTimer = New Timers.Timer(interval.TotalMilliseconds)
+        AddHandler _heartbeatTimer.Elapsed,
+            Sub(sender, e) RaiseEvent HeartbeatReady(Me, New NotificationEventArgs With {.Notification = Me.DefaultMessage})
+    End Sub
+
     Public Sub BeginInterval()
         ' Does nothing while no timer exists.
         If _heartbeatTimer IsNot Nothing Then

@@ -2,6 +2,7 @@
 ''' Explicit values keep each member's number fixed when members are added or reordered.
 ''' </summary>
 Public Enum NotifyType
+   Unknown = 0
    Broadcast = 1
    BroadcastAddress = 2
    BroadcastHeartbeat = 3

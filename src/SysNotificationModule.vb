@@ -71,7 +71,7 @@ Public Class ERequestNotification
     Private _type As NotifyType
     Private _eRequestNotificationPackage As ERequestNotificationPackage = Nothing
 
-    Public Property Data As Object
+    Public Property Data As Object Implements INotification.Data
         Get
             Return _data
         End Get
@@ -127,7 +127,7 @@ Public Class ERequestNotification
     End Sub
 
     Public Overrides Function ToString() As String
-        Return ToXml(Me).ToString()
+        Return Me.ToXml().ToString()
     End Function
 
     Public Function ConvertData() As ERequestNotificationPackage
@@ -225,7 +225,7 @@ Public Class ServiceDefaultKeys
     ''' </summary>
     Private _storeAddressWhenChanged As Boolean = True
 
-    Public Overloads ReadOnly Property DefaultPort As String Implements IServiceKeys.DefaultPort
+    Public Overloads ReadOnly Property DefaultPort As String
         Get
             Return ServiceDefaultKeys.DEFAULT_PORT
         End Get
@@ -234,19 +234,19 @@ Public Class ServiceDefaultKeys
     ''' <summary>
     ''' Key names are not held here but taken from ServiceKeys.Instance, so both stay in step.
     ''' </summary>
-    Public ReadOnly Property ServerAddressKey As String Implements IServiceKeys.NotificationServerAddress
+    Public ReadOnly Property ServerAddressKey As String Implements IServiceKeys.ServerAddressKey
         Get
             Return ServiceKeys.Instance.NotificationServerAddress
         End Get
     End Property
 
-    Public ReadOnly Property ServerPortKey As String Implements IServiceKeys.NotificationServerPort
+    Public ReadOnly Property ServerPortKey As String Implements IServiceKeys.ServerPortKey
         Get
             Return ServiceKeys.Instance.NotificationServerPort
         End Get
     End Property
 
-    Public Overloads ReadOnly Property DefaultHeartbeatInterval As String Implements IServiceKeys.DefaultHeartbeatInterval
+    Public Overloads ReadOnly Property DefaultHeartbeatInterval As String
         Get
             Return ServiceDefaultKeys.DEFAULT_HEARTBEAT_INTERVAL
         End Get

@@ -41,8 +41,8 @@ Public Class ClientProvider
 
         Dim clientQuery = From client In clientsXml _
                           Select New With {.LastAccessed = client.@lastAccessed, _
-                                           .EndpointAddress = client.<Client>.<EndpointAddress>.Value, _
-                                           .MachineName = client.<Client>.<MachineName>.Value}
+                                           .EndpointAddress = client.<EndpointAddress>.Value, _
+                                           .MachineName = client.<MachineName>.Value}
 
         Dim clients As New List(Of INotificationClient)
 
@@ -50,7 +50,7 @@ Public Class ClientProvider
             ' Entries without an endpoint address are skipped, so only reachable clients are
             ' returned. If no entry has an address, the result is an empty list, not Nothing.
             If client.EndpointAddress IsNot Nothing Then
-                Dim nClient As New NotificationClient With {.EndpointAddress = New EndpointAddress(client.EndpointAddress)}
+                Dim nClient As New NotificationClient With {.EndpointAddress = New EndpointAddress(client.EndpointAddress), .MachineName = client.MachineName}
 
                 clients.Add(nClient)
             End If
