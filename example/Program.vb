@@ -29,7 +29,7 @@ Module Program
                 Console.WriteLine("Received {0}: {1}", notification.Type, notification.Message)
                 If TypeOf notification Is ERecordingNotification Then
                     Dim eRecording As ERecordingNotification = notification
-                    Console.WriteLine("  notify user 7: {0}, user 4: {1}", eRecording(7), eRecording(4))
+                    Console.WriteLine("  notify user 7: {0}, user 4: {1}", eRecording.ShouldBeNotified(7), eRecording.ShouldBeNotified(4))
                 End If
                 received.Signal()
             End Sub
