@@ -35,8 +35,8 @@ Public Class ClientEndpointMapper
    ''' <param name="clientToAdd"></param>
    ''' <remarks></remarks>
    Public Sub AddClient(ByVal clientToAdd As INotificationClient)
-      Dim foundClient = _clients.Find(Function(c) c.EndpointAddress = clientToAdd.EndpointAddress)
       SyncLock _clients
+         Dim foundClient = _clients.Find(Function(c) c.EndpointAddress = clientToAdd.EndpointAddress)
          If foundClient Is Nothing Then
             _clients.Add(clientToAdd)
          End If

@@ -16,6 +16,7 @@ Public Class NotificationConnector
       Dim npc = New NotificationConnector()
       If serviceAddress = "" Then serviceAddress = AKeys(Of NotificationServiceValues).Instance().ServiceAddress
       npc.Notify(notification.ToString(), serviceAddress)
+      npc.Dispose()
    End Sub
 
    ''' <summary>

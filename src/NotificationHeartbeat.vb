@@ -55,8 +55,9 @@ Public Class NotificationHeartbeat : Implements IDisposable
     End Sub
 
     Public Sub StopInterval()
-        ' There is no Nothing check here, unlike BeginInterval.
-        _heartbeatTimer.Stop()
+        If _heartbeatTimer IsNot Nothing Then
+            _heartbeatTimer.Stop()
+        End If
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -78,7 +79,7 @@ Public Class NotificationHeartbeat : Implements IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
         ' The flag makes repeat calls do nothing. It is set even when disposing is False.
         If Not Me._disposedValue Then
-            If disposing Then
+            If disposing AndAlso _heartbeatTimer IsNot Nothing Then
                 _heartbeatTimer.Stop()
                 _heartbeatTimer.Dispose()
             End If

@@ -40,6 +40,7 @@ Public Class ServerTests
         proxy.Register("tests")
         Dim notification = MessageFactory.GetContainer(NotifyType.Documents)
         Dim text As String = Nothing
+        Dim openConnections = OpenConnectionsToTheServer()
 
         notification.Message = "sent to the stored address"
         NotificationConnector.Notify(notification)
@@ -55,8 +56,15 @@ Public Class ServerTests
         Threading.Thread.Sleep(500)
         NotificationConnector.Notify(notification)
         Assert.False(callback.Received.TryTake(text, 1000))
+        Assert.Equal(openConnections, OpenConnectionsToTheServer())
         proxy.Abort()
     End Sub
+
+    Private Function OpenConnectionsToTheServer() As Integer
+        Dim port = New Uri(_server.Address).Port
+        Return Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections().Count(
+            Function(c) c.RemoteEndPoint.Port = port AndAlso c.State = Net.NetworkInformation.TcpState.Established)
+    End Function
 
     <Fact>
     Public Sub NotifyWhereNothingListensThrowsWithItsLocation()
