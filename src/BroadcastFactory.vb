@@ -7,8 +7,7 @@ Public Class BroadcastFactory
     ''' Delegates to the ToXml extension, so the element layout is defined in one place.
     ''' </summary>
     Private Function CreateXmlNotification(notification As INotification) As XElement
-        Dim xml = notification.ToXml
-        Return xml
+        Return notification.ToXml
     End Function
 
     Public Function CreateXmlNotification(ByVal message As String, _
@@ -25,12 +24,9 @@ Public Class BroadcastFactory
     ''' well-formed XML fails in XElement.Load.
     ''' </summary>
     Public Function ConvertToNotification(ByVal data As Object) As INotification
-        Dim document As XElement
-
         Dim memStream As New IO.MemoryStream(Text.Encoding.UTF8.GetBytes(data.ToString))
         Dim xmlTextReader As XmlReader = XmlReader.Create(memStream)
-        document = XElement.Load(xmlTextReader)
-        Return ConvertToNotification(document)
+        Return ConvertToNotification(XElement.Load(xmlTextReader))
     End Function
 
     Public Function ConvertToNotification(ByVal xmlMessage As XElement) As INotification

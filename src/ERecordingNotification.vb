@@ -47,12 +47,10 @@ Public Class ERecordingNotification
     ''' </summary>
     Default Public ReadOnly Property ShouldBeNotified(userId As Int32) As Boolean
         Get
-            Dim userIndex As Int32
             If _eRecordNotificationPackage Is Nothing Then
                 _eRecordNotificationPackage = ConvertData()
             End If
-            userIndex = _eRecordNotificationPackage.RelatedUserIds.FindIndex(Function(id) id = userId)
-            If userIndex > -1 Then
+            If _eRecordNotificationPackage.RelatedUserIds.FindIndex(Function(id) id = userId) > -1 Then
                 Return True
             End If
             Return False

@@ -12,8 +12,7 @@ Friend Module Extensions
             Return False
         End If
         Dim number As Integer = 0
-        Dim testResult As Boolean = Int32.TryParse(value, number)
-        Return testResult
+        Return Int32.TryParse(value, number)
     End Function
 
     <System.Runtime.CompilerServices.Extension()> _
@@ -43,17 +42,15 @@ Friend Module Extensions
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ToXml(ByVal notification As PrireVia.INotification) _
                                                                             As XElement
-        Dim result As XElement
         ' The type element carries both the numeric id and the name. ToNotification reads only the
         ' id back. Nothing Data is written as an empty element.
-        result = _
+        Return _
             <Notification>
                 <message><%= notification.Message %></message>
                 <type id=<%= CInt(notification.Type) %>><%= notification.Type.ToString %></type>
                 <data><%= If(notification.Data IsNot Nothing,
                                 notification.Data.ToString, "") %></data>
             </Notification>
-        Return result
     End Function
 
     <System.Runtime.CompilerServices.Extension()> _
@@ -90,11 +87,9 @@ Friend Module Extensions
 
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ToXElement(ByVal xmlText As String) As XElement
-        Dim result As XElement
         Dim memStream As New IO.MemoryStream(Text.Encoding.UTF8.GetBytes(xmlText))
         Dim xmlTextReader As XmlReader = XmlReader.Create(memStream)
-        result = XElement.Load(xmlTextReader)
-        Return result
+        Return XElement.Load(xmlTextReader)
     End Function
 
     <System.Runtime.CompilerServices.Extension()> _
@@ -108,7 +103,6 @@ Friend Module Extensions
             Catch ex As Exception
                 Throw
             End Try
-        Else
         End If
         Return result
     End Function

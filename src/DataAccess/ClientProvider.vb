@@ -50,9 +50,7 @@ Public Class ClientProvider
             ' Entries without an endpoint address are skipped, so only reachable clients are
             ' returned. If no entry has an address, the result is an empty list, not Nothing.
             If client.EndpointAddress IsNot Nothing Then
-                Dim nClient As New NotificationClient With {.EndpointAddress = New EndpointAddress(client.EndpointAddress), .MachineName = client.MachineName}
-
-                clients.Add(nClient)
+                clients.Add(New NotificationClient With {.EndpointAddress = New EndpointAddress(client.EndpointAddress), .MachineName = client.MachineName})
             End If
         Next
 
